@@ -34,8 +34,7 @@ Public Class Form1
     End Function
 
     Private Function TimeStamp() As String
-        ' hh is a 12-hour clock with no AM/PM, so 14:05 shows as 02:05.
-        Return "[" & Format(Now, "MM/dd/yyyy hh:mm:ss") & "]"
+        Return "[" & Format(Now, "MM/dd/yyyy HH:mm:ss") & "]"
     End Function
 
     Private Sub LogToFile(ByVal str As String)
@@ -59,7 +58,7 @@ Public Class Form1
         If Timer1.Enabled = True Then
             Button1.Enabled = False
             Button2.Enabled = True
-            TextBox3.AppendText(String.Format("{0} {1} {2}:{3}", TimeStamp(), "Connected to", TextBox1.Text, port))
+            TextBox3.AppendText(String.Format("{0} {1} {2}:{3}{4}", TimeStamp(), "Connected to", TextBox1.Text, port, vbCrLf))
             LogToFile(String.Format("{0} {1} {2} {3}:{4}", TimeStamp(), Level(1), "Connected to", TextBox1.Text, port))
         End If
 
@@ -104,9 +103,9 @@ Public Class Form1
             While reader.Peek > -1
                 message &= Convert.ToChar(reader.Read).ToString
             End While
-            ' Wire format is text, separator, name; a separator inside the text moves the name to
-            ' a later element.
+            ' Wire format is text, separator, name; the name follows the last separator.
             Dim msgArr() As String = message.Split(separator) 'Here we separate @@name@ from @@message@
+            If msgArr.Length > 2 Then msgArr = New String() {message.Substring(0, message.LastIndexOf(separator)), msgArr(msgArr.Length - 1)}
             ' Messages carrying our own name are dropped, as are ones with no separator.
             If msgArr.Length > 1 AndAlso msgArr(1) <> myName Then 'since I am sending to everyone, I want to stop when it comes around to me
                 If msgArr(0) = "{OFFLINE}" Then 'prep offline command
