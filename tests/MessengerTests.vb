@@ -113,8 +113,8 @@ Public Class MessengerTests
                 End Using
             Next
             Assert.True(WaitFor(Function() form.TextBox3.Text.Contains("OFFLINE")))
-            Assert.Equal("Connected to 127.0.0.1:3223|PeerB: hi|PeerB: a~b test|PeerB IS NOW OFFLINE.|",
-                         Text.RegularExpressions.Regex.Replace(form.TextBox3.Text, "\[[^\]]*\] |" & vbCrLf, Function(m) If(m.Value = vbCrLf, "|", "")))
+            Assert.Equal(String.Join(vbCrLf, "Connected to 127.0.0.1:3223", "PeerB: hi", "PeerB: a~b test", "PeerB IS NOW OFFLINE.", ""),
+                         Text.RegularExpressions.Regex.Replace(form.TextBox3.Text, "\[[^\]]*\] ", ""))
             Dim log As String = LogText.Substring(logged)
             Assert.Contains("] PeerB: hi" & vbCrLf, log)
             Assert.Contains("] PeerB: a~b test" & vbCrLf, log)
