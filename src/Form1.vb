@@ -66,8 +66,8 @@ Public Class Form1
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Try
-            ' Each send opens a new connection, matching the receiver's one-message-per-accept
-            ' reading.
+            ' Each send opens a new connection and closes it after writing, matching the receiver's
+            ' one-message-per-accept reading.
             client = New System.Net.Sockets.TcpClient(TextBox1.Text, port)
             Dim writer As StreamWriter
             writer = New StreamWriter(client.GetStream) 'doesn't have to be named writer
@@ -80,6 +80,8 @@ Public Class Form1
                 LogToFile(String.Format("{0} {1}: {2}", TimeStamp(), myName, TextBox2.Text))
             End If
             writer.Flush()
+            writer.Close()
+            client.Close()
             TextBox2.Clear()
         Catch ex As SocketException
             MsgBox(ex.Message)
@@ -98,11 +100,17 @@ Public Class Form1
         If listener.Pending Then
             message = "" 'Resets message to nothing
             client = listener.AcceptTcpClient
+            client.ReceiveTimeout = 1000
             Dim reader As New StreamReader(client.GetStream)
-            ' Reads until no more data is buffered, so one connection carries one message.
-            While reader.Peek > -1
-                message &= Convert.ToChar(reader.Read).ToString
-            End While
+            ' Reads until the sender closes, so one connection carries one message; a sender that
+            ' stays silent for a second is dropped.
+            Try
+                message = reader.ReadToEnd
+            Catch ex As IOException
+                LogToFile(String.Format("{0} {1} {2}", TimeStamp(), Level(3), ex.Message))
+            End Try
+            reader.Close()
+            client.Close()
             ' Wire format is text, separator, name; the name follows the last separator.
             Dim msgArr() As String = message.Split(separator) 'Here we separate @@name@ from @@message@
             If msgArr.Length > 2 Then msgArr = New String() {message.Substring(0, message.LastIndexOf(separator)), msgArr(msgArr.Length - 1)}

@@ -107,13 +107,24 @@ Public Class MessengerTests
         Dim logged As Integer = LogText.Length
         Dim form As Global.MessengerClient.Form1 = OpenConnected()
         Try
+            ' A message that comes in two pieces is read whole, and a peer that sends nothing does not hold up the window.
+            Dim pieces As New TcpClient("127.0.0.1", 3223)
+            pieces.GetStream.Write(Text.Encoding.UTF8.GetBytes("in two "), 0, 7)
+            Threading.Tasks.Task.Delay(500).ContinueWith(Sub(t)
+                                                             pieces.GetStream.Write(Text.Encoding.UTF8.GetBytes("pieces~PeerB"), 0, 12)
+                                                             pieces.Close()
+                                                         End Sub)
+            Dim silent As New TcpClient("127.0.0.1", 3223)
+            Threading.Tasks.Task.Delay(15000).ContinueWith(Sub(t) silent.Close())
+            Dim started As Date = Now
             For Each message As String In {"hi~PeerB", "a~b test~PeerB", "mine~Blah", "no separator", "{OFFLINE}~PeerB"}
                 Using peer As New TcpClient("127.0.0.1", 3223)
                     peer.GetStream.Write(Text.Encoding.UTF8.GetBytes(message), 0, message.Length)
                 End Using
             Next
             Assert.True(WaitFor(Function() form.TextBox3.Text.Contains("OFFLINE")))
-            Assert.Equal(String.Join(vbCrLf, "Connected to 127.0.0.1:3223", "PeerB: hi", "PeerB: a~b test", "PeerB IS NOW OFFLINE.", ""),
+            Assert.True(Now < started.AddSeconds(8))
+            Assert.Equal(String.Join(vbCrLf, "Connected to 127.0.0.1:3223", "PeerB: in two pieces", "PeerB: hi", "PeerB: a~b test", "PeerB IS NOW OFFLINE.", ""),
                          Text.RegularExpressions.Regex.Replace(form.TextBox3.Text, "\[[^\]]*\] ", ""))
             Dim log As String = LogText.Substring(logged)
             Assert.Contains("] PeerB: hi" & vbCrLf, log)
