@@ -4,10 +4,10 @@ Imports System.IO
 
 Public Class Form1
 
-    Dim port As Integer = 3223
     ''' <summary>
     ''' Both peers must use this one port, for listening and for sending.
     ''' </summary>
+    Dim port As Integer = 3223
     Dim listener As New System.Net.Sockets.TcpListener(port)
     Dim client As System.Net.Sockets.TcpClient
     Dim message As String = ""
